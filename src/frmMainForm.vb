@@ -438,7 +438,7 @@ Public Class frmMainForm
 
         '3つの配列をくっつけてrtnDataに入れる
         '配列の大きさを再定義する
-        ReDim rtnData(sndData.Length + picData.Length + picEndData.Length)
+        ReDim rtnData(sndData.Length + picData.Length + picEndData.Length - 1)
 
         '各配列をrtnDataにコピー
         Array.Copy(sndData, 0, rtnData, 0, sndData.Length)
