@@ -141,8 +141,9 @@ Public Class FormTests
         Click("btn_label")
 
         Assert.Equal("ラベル印刷完了(ACK)", Status())
-        Assert.Equal(New Byte() {&H2, &H1B, &H41}, Job().Take(3).ToArray())
-        Assert.Equal(tail.ToArray(), Job().Skip(Job().Length - tail.Count).ToArray())
+        Dim bytes() As Byte = Job()
+        Assert.Equal(New Byte() {&H2, &H1B, &H41}, bytes.Take(3).ToArray())
+        Assert.Equal(tail.ToArray(), bytes.Skip(bytes.Length - tail.Count).ToArray())
     End Sub
 
     <Fact>

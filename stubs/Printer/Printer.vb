@@ -89,12 +89,13 @@ Public Class Printer
 
         Do
             Using client As TcpClient = listener.AcceptTcpClient()
+                Dim s As NetworkStream = client.GetStream()
                 SyncLock lockObj
-                    stream = client.GetStream()
+                    stream = s
                     held.Clear()
                 End SyncLock
                 Try
-                    Receive(client.GetStream())
+                    Receive(s)
                 Catch ex As IOException
                     '接続が切れた
                 End Try
@@ -125,12 +126,11 @@ Public Class Printer
                     End SyncLock
                     Console.WriteLine("cancel: ACK")
                 End If
-            ElseIf intRaw > 0 Then
-                job.Add(CByte(intByte))
-                intRaw -= 1
             Else
                 job.Add(CByte(intByte))
-                If intByte = ETX Then
+                If intRaw > 0 Then
+                    intRaw -= 1
+                ElseIf intByte = ETX Then
                     SyncLock lockObj
                         held.Add(job.ToArray())
                         Report()
