@@ -192,10 +192,10 @@ Public Class frmMainForm
 
         'ポート未入力の場合はポート設定を行わない
         If txtLanPort.Text <> String.Empty Then
-            ' Non-numeric text throws FormatException, and values above 32767 throw
-            ' OverflowException. The 1 to 9999 range shown on the form is not checked here. When
-            ' the field is blank, Port keeps the structure's default.
-            lanParam.Port = Convert.ToInt16(txtLanPort.Text)
+            ' Non-numeric text and values above 32767 give a parameter error without opening. The
+            ' 1 to 9999 range shown on the form is not checked here. When the field is blank, Port
+            ' keeps the structure's default.
+            If Not Short.TryParse(txtLanPort.Text, lanParam.Port) Then lngRet = -2
         End If
 
         ' 30000 ms is 30 seconds.
@@ -203,7 +203,7 @@ Public Class frmMainForm
 
 
         '接続オープン
-        lngRet = PtLan.open(lanParam)
+        If lngRet = 0 Then lngRet = PtLan.open(lanParam)
 
         '終了コード別処理
         If lngRet = 0 Then

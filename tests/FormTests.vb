@@ -77,6 +77,11 @@ Public Class FormTests
         Assert.Equal("パラメータエラー", Status())
 
         f.Controls("txtLanIpB").Text = "0"
+        f.Controls("txtLanPort").Text = "40000"    'Short に入らない
+        Click("btn_open")
+        Assert.Equal("パラメータエラー", Status())
+        Assert.True(Enabled("btn_open") AndAlso Enabled("btn_End"))
+
         f.Controls("txtLanPort").Text = FreePort().ToString()
         Click("btn_open")
         Assert.Equal("接続失敗", Status())
