@@ -60,25 +60,25 @@ Public Class frmMainForm
         Select Case intStatus
 
             Case 0
-                Me.txtStatus.Text = Convert.ToString("印刷受付無し")
+                Me.txtStatus.Text = "印刷受付無し"
             Case 1
-                Me.txtStatus.Text = Convert.ToString("印刷処理中")
+                Me.txtStatus.Text = "印刷処理中"
             Case 2
-                Me.txtStatus.Text = Convert.ToString("ラベルデータ送信中")
+                Me.txtStatus.Text = "ラベルデータ送信中"
             Case 3
-                Me.txtStatus.Text = Convert.ToString("完了待ち")
+                Me.txtStatus.Text = "完了待ち"
             Case -1
-                Me.txtStatus.Text = Convert.ToString("オフライン")
+                Me.txtStatus.Text = "オフライン"
             Case -2
-                Me.txtStatus.Text = Convert.ToString("ヘッドオープン")
+                Me.txtStatus.Text = "ヘッドオープン"
             Case -3
-                Me.txtStatus.Text = Convert.ToString("ペーパーエンド")
+                Me.txtStatus.Text = "ペーパーエンド"
             Case -4
-                Me.txtStatus.Text = Convert.ToString("リボンエンド")
+                Me.txtStatus.Text = "リボンエンド"
             Case -5
-                Me.txtStatus.Text = Convert.ToString("センサエラー")
+                Me.txtStatus.Text = "センサエラー"
             Case -6
-                Me.txtStatus.Text = Convert.ToString("カバーオープン")
+                Me.txtStatus.Text = "カバーオープン"
 
         End Select
 
@@ -115,7 +115,7 @@ Public Class frmMainForm
         ' Return codes 252 to 255 have the same meanings as for outputLabel.
         Dim rcvdata As ST3CLS_VB.PtReceiveData
 
-        rcvdata.Ret = Convert.ToByte(&HFF)
+        rcvdata.Ret = &HFF
 
 
         'キャンセル送信
@@ -126,7 +126,7 @@ Public Class frmMainForm
         Select Case rcvdata.Ret
 
             Case 0
-                Me.txtStatus.Text = Convert.ToString("キャンセル完了")
+                Me.txtStatus.Text = "キャンセル完了"
 
             Case 252
                 Me.txtStatus.Text = "未接続"
@@ -208,7 +208,7 @@ Public Class frmMainForm
         '終了コード別処理
         If lngRet = 0 Then
 
-            txtStatus.Text = Convert.ToString("接続成功")
+            txtStatus.Text = "接続成功"
             ' End stays disabled while connected, and the form has no control box, so the only way
             ' to exit is after a successful disconnect or a failed connect.
             btn_open.Enabled = False
@@ -218,7 +218,7 @@ Public Class frmMainForm
             btn_close.Enabled = True
 
         ElseIf lngRet = -1 Then
-            txtStatus.Text = Convert.ToString("接続失敗")
+            txtStatus.Text = "接続失敗"
             btn_open.Enabled = True
             btn_End.Enabled = True
             btn_label.Enabled = False
@@ -226,7 +226,7 @@ Public Class frmMainForm
             btn_close.Enabled = False
 
         ElseIf lngRet = -2 Then
-            txtStatus.Text = Convert.ToString("パラメータエラー")
+            txtStatus.Text = "パラメータエラー"
             btn_open.Enabled = True
             btn_End.Enabled = True
             btn_label.Enabled = False
@@ -295,7 +295,7 @@ Public Class frmMainForm
 
         Dim rcvdata As ST3CLS_VB.PtOutputResult
 
-        rcvdata.Ret = Convert.ToByte(&HFF)
+        rcvdata.Ret = &HFF
 
         Dim binTELRIVIA123() As Byte
 
@@ -327,25 +327,25 @@ Public Class frmMainForm
         Select Case rcvdata.Ret
 
             Case &H1
-                txtStatus.Text = Convert.ToString("印刷処理中")
+                txtStatus.Text = "印刷処理中"
 
             Case &H6
-                txtStatus.Text = Convert.ToString("ラベル印刷完了(ACK)")
+                txtStatus.Text = "ラベル印刷完了(ACK)"
 
             Case &H15
-                txtStatus.Text = Convert.ToString("ラベル印刷完了(NAK)")
+                txtStatus.Text = "ラベル印刷完了(NAK)"
 
             Case 253
-                txtStatus.Text = Convert.ToString("ラベル印刷中止")
+                txtStatus.Text = "ラベル印刷中止"
 
             Case 254
-                txtStatus.Text = Convert.ToString("タイムアウトエラー(要切断)")
+                txtStatus.Text = "タイムアウトエラー(要切断)"
 
             Case 255
-                txtStatus.Text = Convert.ToString("システムエラー")
+                txtStatus.Text = "システムエラー"
 
             Case 252
-                txtStatus.Text = Convert.ToString("未接続")
+                txtStatus.Text = "未接続"
 
         End Select
 
@@ -526,7 +526,7 @@ Public Class frmMainForm
         '終了コード別処理
         If Ret = True Then
             ' After a successful close, only connect and exit are available again.
-            txtStatus.Text = Convert.ToString("切断成功")
+            txtStatus.Text = "切断成功"
             btn_open.Enabled = True
             btn_End.Enabled = True
             btn_label.Enabled = False
@@ -535,7 +535,7 @@ Public Class frmMainForm
             btn_close.Enabled = False
             Refresh()
         ElseIf Ret = False Then
-            txtStatus.Text = Convert.ToString("切断失敗")
+            txtStatus.Text = "切断失敗"
             ' After a failed close, the connection is treated as still open, so the printing and
             ' disconnect buttons come back.
             btn_open.Enabled = False
