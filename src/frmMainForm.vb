@@ -85,13 +85,10 @@ Public Class frmMainForm
     End Sub
 
     Private Sub mniStop_Click(sender As Object, e As EventArgs)
-        Dim lngRet As Integer
-
-        lngRet = PtLan.stop()
+        PtLan.stop()
         Refresh()
         Activate()
         Focus()
-        Return
     End Sub
 
     '******************************************************************************
@@ -151,7 +148,6 @@ Public Class frmMainForm
         Me.Refresh()
         Activate()
         Focus()
-        Return
     End Sub
 
 
@@ -237,7 +233,6 @@ Public Class frmMainForm
         Me.Refresh()
         Activate()
         Focus()
-        Return
     End Sub
 
     '******************************************************************************
@@ -253,12 +248,6 @@ Public Class frmMainForm
     '
     '******************************************************************************
     Private Sub btn_label_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_label.Click
-
-        Dim fname As String
-        Dim asmName As System.Reflection.AssemblyName
-
-        asmName = System.Reflection.Assembly.GetExecutingAssembly().GetName()
-        fname = asmName.CodeBase
 
         Dim appPath As String
         appPath = System.IO.Path.GetDirectoryName( _
@@ -356,7 +345,6 @@ Public Class frmMainForm
         Refresh()
         Activate()
         Focus()
-        Return
     End Sub
 
     Private Function LabelData() As Byte()
@@ -549,19 +537,15 @@ Public Class frmMainForm
 
         Activate()
         Focus()
-        Return
     End Sub
 
     Private Sub btn_stop_Click(sender As Object, e As EventArgs) Handles btn_stop.Click
-        Dim lngRet As Integer
-
         ' The return value of stop is not checked. The button state is left for the blocked print
         ' or cancel handler to restore.
-        lngRet = PtLan.stop()
+        PtLan.stop()
         Refresh()
         Activate()
         Focus()
-        Return
     End Sub
 
     Private Sub rdbPrnType1_CheckedChanged(sender As Object, e As EventArgs) Handles rdbPrnType1.CheckedChanged
