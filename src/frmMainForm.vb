@@ -286,10 +286,10 @@ Public Class frmMainForm
 
         rcvdata.Ret = &HFF
 
-        Dim binTELRIVIA123() As Byte
+        Dim binLabelData() As Byte
 
         If rdbPrnType1.Checked = True Then
-            binTELRIVIA123 = LabelData()
+            binLabelData = LabelData()
         Else
             'バイナリファイル読込
             Dim fs As New System.IO.FileStream(appPath + "\Label.txt", _
@@ -298,7 +298,7 @@ Public Class frmMainForm
             Dim rd As New System.IO.BinaryReader(fs)
 
             ' ファイルをすべてバイナリで読み込み
-            binTELRIVIA123 = rd.ReadBytes(CInt(fs.Length))
+            binLabelData = rd.ReadBytes(CInt(fs.Length))
 
             '終了処理
             fs.Close()
@@ -306,7 +306,7 @@ Public Class frmMainForm
         End If
 
         'ラベル印刷処理
-        rcvdata = PtLan.outputLabel(binTELRIVIA123)
+        rcvdata = PtLan.outputLabel(binLabelData)
 
         ' Stop polling before showing the result, so a later tick cannot overwrite the final
         ' status text set below.
